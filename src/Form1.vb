@@ -1,0 +1,521 @@
+Imports System.IO
+Imports Aspose.Pdf
+Public Class Form1
+    Private Declare Function ShellExecute Lib "shell32.dll" Alias "ShellExecuteA" (ByVal hWnd As Long, ByVal lpOperation As String, ByVal lpFile As String, ByVal lpParameters As String, ByVal lpDirectory As String, ByVal nShowCmd As Long) As Long
+    Private Declare Function MakeSureDirectoryPathExists Lib "imagehlp.dll " (ByVal DirPath As String) As Long
+    Private Declare Function PathFileExists Lib "shlwapi" Alias "PathFileExistsA" (ByVal pszPath As String) As Long
+    Dim FsLoadMe As Boolean
+    Dim AppCodes As String, IpAddr As String, MulApp As Boolean
+    Private VLD As Boolean
+    Private Const TryNum As Integer = 8
+    Private SortArr(,) As String = New String(0, 0) {}
+    Private DelFiles As String
+    Private Abort As Boolean
+    Private Bobo(,) As String = New String(0, 0) {}
+    Private AppTitle As String
+    Private HasDoneC As Long
+    Private Fi As Long, Fir As Long
+#Region "   Pdf2Word"
+    Private Function PdfToWord(ByVal sPdf As String, ByVal OutDoc As String) As Boolean
+        ' Load source PDF file
+        Dim pdfDoc As New Document(sPdf)
+        pdfDoc.Convert("I:\PdfToWord.doc", PdfFormat.PDF_A_1A, ConvertErrorAction.None)
+    End Function
+#End Region
+    Private Sub BCmdIn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BCmdIn.Click
+        FD.ShowNewFolderButton = False
+        On Error Resume Next
+        FD.ShowDialog()
+        If Err.Number <> 0 Then
+            Beep()
+            Exit Sub
+        End If
+        LIn.Text = FD.SelectedPath
+        ' Dir with FileAttribute.Directory returns "" when the path is not an existing folder, so
+        ' merging stays disabled.
+        If Dir(LIn.Text, FileAttribute.Directory) <> "" Then BCmdDo.Enabled = True
+    End Sub
+
+    Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        If AppTitle <> "" Then SaveSetting(AppTitle, "Default", "Speed", CStr(1))
+    End Sub
+
+    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        If MsgBox("关闭程序？", MsgBoxStyle.DefaultButton2 Or MsgBoxStyle.Critical Or MsgBoxStyle.OkCancel Or MsgBoxStyle.Question, "消息") = MsgBoxResult.Cancel Then
+            e.Cancel = True
+        End If
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        ' The command line is tab-separated: the folder, then "1" to set VLD, then the settings
+        ' key. When any arguments are given, all three fields are needed.
+        Dim CMD As String = Command()
+        Dim MyParas() As String = CMD.Split(Chr(9))
+        If File.Exists("I:\51203044_CompletionReport.pdf") Then
+            PdfToWord("I:\51203044_CompletionReport.pdf", "I:\51203044_CompletionReport.doc")
+        End If
+        If CMD <> "" Then
+            LIn.Text = MyParas(0)
+            BCmdDo.Enabled = True
+            VLD = MyParas(1) = "1"
+            SaveSetting(MyParas(2), "Default", "Speed", CStr(0))
+            AppTitle = MyParas(2)
+        Else
+            BCmdDo.Enabled = False
+        End If
+    End Sub
+
+    Private Sub BCmdDo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BCmdDo.Click
+        If Dir(LIn.Text, FileAttribute.Directory) = "" Then
+            MsgBox("请指定待合并的Pdf文档所在的主目录！", MsgBoxStyle.DefaultButton1 Or MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, "消息")
+            BCmdIn.Focus()
+            Exit Sub
+        End If
+        ' DoEvents lets clicks through during the run, so both buttons stay disabled to prevent a
+        ' second, nested run.
+        BCmdDo.Enabled = False
+        BCmdIn.Enabled = False
+        HasDoneC = 0L
+        Abort = False
+        Application.DoEvents()
+        ChAllToOne.Enabled = False
+        SearchFile(LIn.Text, True)
+        MsgBox("Pdf文档合并完毕！", MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "消息")
+        ChAllToOne.Checked = False
+        ChAllToOne.Enabled = True
+        Shell("explorer.exe """ & LIn.Text & """", AppWinStyle.NormalFocus)
+        ' Restores the title, which the progress text overwrote.
+        text = Tag
+        BCmdDo.Enabled = True
+        BCmdIn.Enabled = True
+
+    End Sub
+#Region "   全面提取Pdf文档"
+    ''' <summary>
+    ''' 递归提取子文件夹中的Pdf文档
+    ''' </summary>
+    Function SearchFile(ByVal folder As String, Optional ByVal PdfMerge As Boolean = False)
+        Dim str_files() As String
+        Dim strFile As String
+        Dim dTmp As String = ""
+        Dim sPath As String
+        Dim PdfPath As String = ""
+        Dim PdfName As String = ""
+        Dim PdfI() As String
+        Dim StrA As String = ""
+        If Not Directory.Exists(folder) Then Return String.Empty
+        PdfI = Directory.GetFiles(folder)
+        Dim MStr As String = ""
+        Dim I As Integer
+        Dim SubStr As String
+        Dim MyPdfF() As String
+        Dim FF As Long, Fi As Long, Fir As Long
+        Dim tmp As String = ""
+        ' When merging, the loop exits after its first file, so a folder is handled once if it
+        ' holds at least one PDF.
+        For I = 0 To PdfI.GetUpperBound(0)
+            SubStr = ""
+            Fi = InStrRev(PdfI(I), ".")
+            On Error Resume Next
+            SubStr = "*" & Mid(PdfI(I), CInt(Fi)).ToLower
+            Fi = InStrRev(PdfI(I), "\")
+            sPath = Strings.Left(PdfI(I), CInt(Fi))
+            If PdfMerge Then
+                strFile = Dir(sPath & "\*.pdf")
+                If strFile <> "" Then
+                    GetFiles(folder)
+                    ' All-to-one mode writes the parent folder's "<folder name>.pdf", e.g.
+                    ' D:\Main\A gives D:\Main\A.pdf.
+                    If ChAllToOne.Checked Then
+                        str_files = Directory.GetFiles(folder)
+                        HasDoneC = HasDoneC + 1L
+                        Fi = InStrRev(folder, "\")
+                        PdfPath = Strings.Left(folder, Fi - 1)
+                        PdfName = Mid(folder, Fi + 1)
+                        PdfPath = PdfPath & "\" & PdfName & ".pdf"
+                        FF = str_files.GetUpperBound(0)
+                        DelFiles = ""
+                        SortArr = Nothing
+                        ReDim SortArr(CInt(FF), 1)
+                        Bobo = Nothing
+                        ReDim Bobo(CInt(FF), 1)
+                        For MFi = 0 To FF
+                            Fi = InStrRev(str_files(MFi), "\")
+                            dTmp = Mid(str_files(MFi), Fi + 1)
+                            Fi = InStrRev(dTmp, ".")
+                            dTmp = Strings.Left(dTmp, Fi - 1)
+                            DelFiles = DelFiles & dTmp & vbTab
+                            Bobo(MFi, 0) = dTmp
+                            Bobo(MFi, 1) = CStr(0)
+                            Me.Text = Tag & "  Pdf文件名再次提取中..." & MFi + 1 & "/" & FF & "，已合并" & HasDoneC
+                            Application.DoEvents()
+                        Next
+                        ' The trailing vbTab makes Fir equal the number of names.
+                        MyPdfF = Split(DelFiles, vbTab)
+                        Fir = UBound(MyPdfF)
+                        If Fir > 0 Then MyMergPdf(MyPdfF, folder, "", PdfPath)
+
+                        For MFi = 0 To Fir
+                            On Error Resume Next
+                            Kill(str_files(MFi))
+                            Application.DoEvents()
+                        Next
+                        ' Without VLD, the run stops after five folders have been merged.
+                        If HasDoneC >= 5L And Not VLD Then
+                            Abort = True
+                        End If
+                    End If
+                    SortArr = Nothing
+                    Bobo = Nothing
+                End If
+                Exit For
+            End If
+            Application.DoEvents()
+        Next
+        ' ChSub is checked and disabled in the designer, so subfolders are always searched.
+        If Not ChSub.Checked Then Return String.Empty
+        str_files = Directory.GetDirectories(folder)
+        For I = 0 To str_files.GetUpperBound(0)
+            SearchFile(str_files(I), PdfMerge)
+            Application.DoEvents()
+        Next
+    End Function
+#End Region
+#Region "   提取与子文件夹不同的Pdf文档"
+    ''' <summary>
+    ''' 提取某一子文件夹中的Pdf文档
+    ''' </summary>
+    Private Function GetFiles(ByVal Subpath As String) As Boolean
+        Dim PName As String
+        Dim dTmp As String = ""
+        Dim Rst As Boolean
+        Dim tmpStr As String
+        Dim AllF() As String
+        Dim T1 As String
+        Dim FndPdf As Boolean
+        Dim AllFn As Long
+        Dim FoundFile As Boolean
+        Dim T0 As Long
+        Dim T3 As String = "999999999"
+        Dim strFile As String
+        Dim AllFs As String = ""
+        ' Dir returns bare file names, in the order the file system lists them.
+        strFile = Dir(Subpath & "\*.pdf")
+        Dim I As Integer
+        If strFile = "" Then Return FndPdf
+        I = 0L
+        AllFs = ""
+        Do
+            AllFs = AllFs & strFile & vbCrLf
+            strFile = Dir()
+            I = I + 1L
+            Application.DoEvents()
+            Me.Text = Tag & "   Pdf文件计数中..." & I
+        Loop Until strFile = ""
+        ' The trailing vbCrLf leaves an empty last element, so AllFn equals the file count. For
+        ' example, three files split into four elements, giving AllFn = 3.
+        AllF = Split(AllFs, vbCrLf)
+        Dim I0 As Integer
+        Dim PDFStr As String = ""
+        Dim T2 As String
+        Dim T4 As String
+        Dim j As Long
+        Dim tmps As String = ""
+        AllFn = AllF.GetUpperBound(0)
+        SortArr = Nothing
+        If AllFn = 0 Then Return FndPdf
+        ReDim SortArr(CInt(AllFn - 1), 1)
+        DelFiles = ""
+        j = 0
+        For I = 0 To AllFn - 1
+            Me.Text = Tag & "   文件名提取中..." & I + 1 & "/" & AllFn
+            I0 = InStrRev(AllF(I), ".")
+            T1 = Strings.Left(AllF(I), I0 - 1)
+            Rst = GetBaseNum(T1, PName, T3)
+            If Rst Then
+                DelFiles = DelFiles & AllF(I) & vbCrLf
+            End If
+            Application.DoEvents()
+        Next
+        ' Builds runs of consecutive files sharing one base. tmps holds the run's names separated
+        ' by Chr(0).
+        For I = 0 To AllFn - 1
+            If Not FoundFile Then FoundFile = False
+            I0 = InStrRev(AllF(I), ".")
+            T1 = Strings.Left(AllF(I), I0 - 1)
+            Rst = GetBaseNum(T1, PName, T3)
+            If Rst Then
+                SortArr(j, 1) = T3
+                SortArr(j, 0) = T1
+                j = j + 1L
+                ' A base ending in "_" has it trimmed, so "Rep_1" and "Rep1" join the same run and
+                ' the output is named Rep.pdf.
+                PName = Trim(PName)
+                If Strings.Right(PName, 1) = "_" Then
+                    PName = Strings.Left(PName, Len(PName) - 1)
+                End If
+                ' An empty PDFStr means a new run starts here.
+                If PDFStr = PName Or PDFStr = "" Then
+                    PDFStr = PName
+                    tmpStr = PName
+                    If j = 1 Then tmps = ""
+                    tmps = tmps & AllF(I) & Chr(0)
+                    T2 = Subpath & "\" & PName & ".pdf"
+                Else
+                    ' The base changed, so the finished run is flushed and the current file starts
+                    ' the next run.
+                    PDFStr = ""
+                    Dim PF() As String = Split(tmps, Chr(0))
+                    tmps = AllF(I) & Chr(0)
+                    T0 = UBound(PF)
+                    j = 0L
+                    ' Split leaves a trailing empty element, so T0 > 1 means at least two names. A
+                    ' single file is never merged or deleted.
+                    If T0 > 1L Then
+                        ' Strips the 4-character ".pdf" from the first bare name, e.g. "Scan3.pdf"
+                        ' gives "Scan3".
+                        If tmpStr = "" Then
+                            I0 = InStrRev(AllF(0), "\")
+                            T4 = Mid(AllF(0), I0 + 1)
+                            tmpStr = Strings.Left(T4, Len(T4) - 4)
+                        End If
+                        MyMergPdf(PF, Subpath, tmpStr, T2)
+                        ' Stopping at T0 - 1 skips only the empty trailing element, so every name
+                        ' in the run is deleted.
+                        For I0 = 0 To T0 - 1L
+                            On Error Resume Next
+                            Kill(Subpath & "\" & PF(I0))
+                        Next
+                        FoundFile = False
+                    End If
+                    SortArr(j, 1) = T3
+                    SortArr(j, 0) = T1
+                    j = j + 1L
+                End If
+            ElseIf Not Rst And tmps <> "" Then
+                FoundFile = True
+                tmpStr = PDFStr
+                PDFStr = ""
+                Dim PF() As String = Split(tmps, Chr(0))
+                tmps = AllF(I) & Chr(0)
+                T0 = UBound(PF)
+                j = 0L
+                If T0 > 1L Then
+                    If tmpStr = "" Then
+                        I0 = InStrRev(AllF(0), "\")
+                        T4 = Mid(AllF(0), I0 + 1)
+                        tmpStr = Strings.Left(T4, Len(T4) - 4)
+                    End If
+                    MyMergPdf(PF, Subpath, tmpStr, T2)
+                    For I0 = 0 To T0 - 1L
+                        On Error Resume Next
+                        Kill(Subpath & "\" & PF(I0))
+                    Next
+                    FoundFile = False
+                End If
+            Else
+                FoundFile = False
+                PDFStr = ""
+                tmps = ""
+            End If
+            If Abort Then Exit For
+            Application.DoEvents()
+        Next
+        ' Flushes the last run, which no base change has closed.
+        Dim PF2() As String = Split(tmps, Chr(0))
+        T0 = UBound(PF2)
+        If T0 > 1L Then
+            If tmpStr = "" Then
+                I0 = InStrRev(AllF(0), "\")
+                T4 = Mid(AllF(0), I0 + 1)
+                tmpStr = Strings.Left(T4, Len(T4) - 4)
+            End If
+            MyMergPdf(PF2, Subpath, tmpStr, T2)
+            For I0 = 0 To T0 - 1L
+                On Error Resume Next
+                Kill(Subpath & "\" & PF2(I0))
+                Application.DoEvents()
+            Next
+            FoundFile = False
+        End If
+        Return FndPdf
+    End Function
+
+
+    ''' <summary>
+    ''' Bubble-sorts Bobo by Val of column 1, then copies the names in column 0 back into SortArr.
+    ''' Returns True if any pair was swapped.
+    ''' </summary>
+    Private Function PopoAsc(ByVal m As Integer) As Boolean
+        Dim i1 As Integer
+        Dim j1 As Integer
+        Dim Dsa As Boolean
+        Dim I5 As String
+        Dim i2 As Integer
+        For i1 = 1 To m - 1
+            For j1 = 1 To m - i1
+                On Error Resume Next
+                ' Val makes the order numeric, not textual, so "2" comes before "10" and "007"
+                ' counts as 7.
+                If Val(Bobo(j1, 1)) > Val(Bobo(j1 + 1, 1)) Then
+                    For i2 = 0 To 1
+                        On Error Resume Next
+                        I5 = Bobo(j1, i2)
+                        Dsa = True
+                        On Error Resume Next
+                        Bobo(j1, i2) = Bobo(j1 + 1, i2)
+                        On Error Resume Next
+                        Bobo(j1 + 1, i2) = I5
+                    Next
+                End If
+                Application.DoEvents()
+            Next
+        Next
+        For i1 = 0 To m - 1
+            SortArr(i1, 0) = Bobo(i1, 0)
+            Application.DoEvents()
+        Next
+        Return Dsa
+    End Function
+    ''' <summary>
+    ''' Splits a name into a base and trailing digits, e.g. "Rep_12" gives base "Rep_" and number
+    ''' "12" and returns True. A name not ending in a digit returns False, with base = whole name
+    ''' and number "9999999999". An all-digit name gives an empty base.
+    ''' </summary>
+    Private Function GetBaseNum(ByVal FileName As String, ByRef BaseName As String, ByRef Number As String) As Boolean
+        Dim T1 As String = ""
+        Dim FF As Boolean
+        FF = False
+        Dim TT As String
+        TT = Strings.Right(FileName, 1)
+        ' The checks compare single characters as strings, so only the ASCII digits 0 to 9 count
+        ' as digits.
+        If TT < "0" Or TT > "9" Then
+            GetBaseNum = False
+            BaseName = FileName
+            Number = "9999999999"
+            Exit Function
+        End If
+        ' Scans from the end, so only the last run of digits is the serial: "A1_07" gives base
+        ' "A1_" and number "07".
+        For i = Len(FileName) To 1 Step -1
+            TT = Mid(FileName, i, 1)
+            If TT < "0" Or TT > "9" Then
+                BaseName = Strings.Left(FileName, i)
+                Number = Mid(FileName, i + 1)
+                FF = True
+                Exit For
+            End If
+        Next
+        If Not FF Then
+            BaseName = ""
+            Number = FileName
+        End If
+        GetBaseNum = True
+        Exit Function
+    End Function
+
+    ''' <summary>
+    ''' Merges into the first listed document and writes it to PdfName. Each appended source is
+    ''' deleted right after its pages are added, and the first source is deleted after saving.
+    ''' </summary>
+    Public Function MyMergPdf(ByVal PdfFiles() As String, ByVal Path As String, ByVal BaseName As String, ByVal PdfName As String) As Boolean
+        Dim TitLe As String
+        Dim i As Long
+        Dim PosI As Integer, PosI2 As Integer
+        Dim RotAngle As Double, RotAngle2 As Double
+        Dim HeiG As Double, WidtH As Double, HeiG2 As Double, WidtH2 As Double
+        Dim StrA As String
+        Dim Res As Boolean
+        Dim PdF As Document
+        Dim UB As Long = UBound(PdfFiles)
+        Dim TmPr As String
+        Dim PdfF As Document
+        Dim MyFN As String
+        Dim PgC As Integer, PgC2 As Integer
+        Dim RstG As Boolean
+        Me.Text = Tag & "  Pdf文件名排序中，请稍候..." & "，已合并" & HasDoneC
+        ' A non-empty BaseName means a serial-number group, so Bobo is refilled from SortArr and
+        ' sorted by serial. With an empty BaseName, Bobo keeps the order SearchFile gave it.
+        If BaseName <> "" Then
+            ReDim Bobo(UB - 1L, 1)
+            For i = 0 To UB - 1L
+                Bobo(i, 0) = SortArr(i, 0)
+                Bobo(i, 1) = SortArr(i, 1)
+                Application.DoEvents()
+            Next
+            RstG = PopoAsc(CInt(UB))
+        End If
+        ' Once active, On Error Resume Next covers the rest of this method, so a missing old
+        ' output or a failed load or delete does not stop the loop.
+        On Error Resume Next
+        Kill(PdfName)
+        StrA = ""
+        ' StrA is the base of the first file and is the prefix every later file must share.
+        Res = GetBaseNum(Bobo(0, 0), StrA, TmPr)
+        Me.Text = Tag & "  正在合并Pdf中..." & "，已合并" & HasDoneC
+        PdF = New Document(Path & "\" & Bobo(0, 0) & ".pdf")
+        PgC = PdF.Pages.Count
+        ' Landscape means width greater than height. Such pages get a 270 degree rotation so they
+        ' read upright.
+        If ChHV.Checked Then
+            For j = 1 To PgC
+                WidtH = PdF.Pages(j).PageInfo.Width
+                HeiG = PdF.Pages(j).PageInfo.Height
+                If WidtH > HeiG Then
+                    PdF.Pages(j).Rotate = Aspose.Pdf.Rotation.on270
+                End If
+            Next
+        End If
+        For i = 1 To PdfFiles.GetUpperBound(0)
+            If PdfFiles(i) <> "" Then
+                ' In group mode, merging stops at the first name without the prefix.
+                If Not Bobo(i, 0) Like StrA & "*" And BaseName <> "" Then Exit For
+                PdfF = New Document(Path & "\" & Bobo(i, 0) & ".pdf")
+                If ChHV.Checked Then
+                    PgC = PdfF.Pages.Count
+                    For PosI = 1 To PgC
+                        WidtH2 = PdfF.Pages(PosI).PageInfo.Width
+                        HeiG2 = PdfF.Pages(PosI).PageInfo.Height
+                        If WidtH2 > HeiG2 Then
+                            PdfF.Pages(PosI).Rotate = Aspose.Pdf.Rotation.on270
+                        End If
+                    Next
+                End If
+                On Error Resume Next
+                PdF.Pages.Add(PdfF.Pages)
+                Me.Text = Me.Tag & "  正在合并Pdf中..." & i + 1L & "/" & UB & "；已合并" & HasDoneC
+                On Error Resume Next
+                Kill(Path & "\" & Bobo(i, 0) & ".pdf")
+            End If
+            Application.DoEvents()
+        Next
+        On Error Resume Next
+        PdF.Save(PdfName)
+        On Error Resume Next
+        Kill(Path & "\" & Bobo(0, 0) & ".pdf")
+        If ChAllToOne.Checked Then
+            ' In all-to-one mode SearchFile does the counting, so the count is not raised here.
+            If HasDoneC > 5L And Not VLD Then
+                Abort = True
+            End If
+            Exit Function
+        End If
+        HasDoneC = HasDoneC + 1L
+        ' Without VLD, the run stops after TryNum (8) merges.
+        If HasDoneC > TryNum And Not VLD Then
+            Abort = True
+        End If
+    End Function
+#End Region
+    Private Sub BCmdAbout_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BCmdAbout.Click
+        Dim AboutStr As String
+        AboutStr = "本程序为将指定主目录下的子文件夹中的含有共同基准名+系列号的Pdf文档合并成一个以基准名命名的新文档，同时删除被合并的Pdf文档！" & vbCrLf
+        AboutStr = AboutStr & "本品由示例文件批量处理工作室出品！" & vbCrLf
+        AboutStr = AboutStr & "版权所有，未经许可，不得分发、复制、仿制、盗损、破解、挪用，违者必究！" & vbCrLf
+        AboutStr = AboutStr & "技术支持与反馈、联系：QQ10000000；" & "support@mail.example" & vbCrLf
+        AboutStr = AboutStr & "支付宝：support@mail.example，微信：13800000000。"
+        MsgBox(AboutStr, MsgBoxStyle.Information Or MsgBoxStyle.OkOnly, "消息")
+    End Sub
+
+End Class

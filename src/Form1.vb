@@ -118,7 +118,7 @@ Public Class Form1
             Fi = InStrRev(PdfI(I), ".")
             On Error Resume Next
             SubStr = "*" & Mid(PdfI(I), CInt(Fi)).ToLower
-            Fi = InStrRev(PdfI(I), "\")
+            Fi = InStrRev(PdfI(I), Path.DirectorySeparatorChar)
             sPath = Strings.Left(PdfI(I), CInt(Fi))
             If PdfMerge Then
                 strFile = Dir(sPath & "\*.pdf")
@@ -127,9 +127,10 @@ Public Class Form1
                     ' All-to-one mode writes the parent folder's "<folder name>.pdf", e.g.
                     ' D:\Main\A gives D:\Main\A.pdf.
                     If ChAllToOne.Checked Then
-                        str_files = Directory.GetFiles(folder)
+                        str_files = Directory.GetFiles(folder, "*.pdf")
+                        Array.Sort(str_files, StringComparer.OrdinalIgnoreCase)
                         HasDoneC = HasDoneC + 1L
-                        Fi = InStrRev(folder, "\")
+                        Fi = InStrRev(folder, Path.DirectorySeparatorChar)
                         PdfPath = Strings.Left(folder, Fi - 1)
                         PdfName = Mid(folder, Fi + 1)
                         PdfPath = PdfPath & "\" & PdfName & ".pdf"
@@ -140,7 +141,7 @@ Public Class Form1
                         Bobo = Nothing
                         ReDim Bobo(CInt(FF), 1)
                         For MFi = 0 To FF
-                            Fi = InStrRev(str_files(MFi), "\")
+                            Fi = InStrRev(str_files(MFi), Path.DirectorySeparatorChar)
                             dTmp = Mid(str_files(MFi), Fi + 1)
                             Fi = InStrRev(dTmp, ".")
                             dTmp = Strings.Left(dTmp, Fi - 1)
@@ -222,6 +223,7 @@ Public Class Form1
         Dim j As Long
         Dim tmps As String = ""
         AllFn = AllF.GetUpperBound(0)
+        Array.Sort(AllF, 0, CInt(AllFn), StringComparer.OrdinalIgnoreCase)
         SortArr = Nothing
         If AllFn = 0 Then Return FndPdf
         ReDim SortArr(CInt(AllFn - 1), 1)

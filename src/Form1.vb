@@ -266,7 +266,7 @@ Public Class Form1
                 Else
                     ' The base changed, so the finished run is flushed and the current file starts
                     ' the next run.
-                    PDFStr = ""
+                    PDFStr = PName
                     Dim PF() As String = Split(tmps, Chr(0))
                     tmps = AllF(I) & Chr(0)
                     T0 = UBound(PF)
@@ -355,7 +355,7 @@ Public Class Form1
         Dim I5 As String
         Dim i2 As Integer
         For i1 = 1 To m - 1
-            For j1 = 1 To m - i1
+            For j1 = 0 To m - i1 - 1
                 On Error Resume Next
                 ' Val makes the order numeric, not textual, so "2" comes before "10" and "007"
                 ' counts as 7.
@@ -453,8 +453,11 @@ Public Class Form1
         On Error Resume Next
         Kill(PdfName)
         StrA = ""
-        ' StrA is the base of the first file and is the prefix every later file must share.
+        ' StrA is the base of the first file, trimmed as GetFiles trims it, and is the prefix every
+        ' later file must share.
         Res = GetBaseNum(Bobo(0, 0), StrA, TmPr)
+        StrA = Trim(StrA)
+        If Strings.Right(StrA, 1) = "_" Then StrA = Strings.Left(StrA, Len(StrA) - 1)
         Me.Text = Tag & "  正在合并Pdf中..." & "，已合并" & HasDoneC
         PdF = New Document(Path & "\" & Bobo(0, 0) & ".pdf")
         PgC = PdF.Pages.Count

@@ -1,8 +1,12 @@
 Imports System.IO
 Imports System.Runtime.InteropServices
+Imports PdfSharp.Drawing
+Imports PdfSharp.Pdf
+Imports PdfSharp.Pdf.IO
 Imports Xunit
 
 Public Class Form1Tests
+    Implements IDisposable
     Private ReadOnly Key As String = "YCPdfMergeSP.Tests." & Guid.NewGuid().ToString("N")
     Private ReadOnly Main As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Key)).FullName
 
@@ -37,6 +41,39 @@ Public Class Form1Tests
         t.Dispose()
         Return title
     End Function
+
+    ''' <summary>Writes a PDF with a page w points wide and 500 high for each width, so that a page
+    ''' shows where it came from; a page wider than 500 is landscape.</summary>
+    Private Sub Pdf(ByVal name As String, ByVal ParamArray widths() As Integer)
+        Dim d As New PdfDocument
+        For Each w As Integer In widths
+            d.AddPage().MediaBox = New PdfRectangle(New XPoint(0, 0), New XPoint(w, 500))
+        Next
+        Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Main, name)))
+        d.Save(Path.Combine(Main, name))
+    End Sub
+
+    ''' <summary>The widths of a PDF's pages in order, "@270" marking a page turned by 270 degrees.</summary>
+    Private Function Pages(ByVal name As String) As String
+        Return String.Join(" ", PdfReader.Open(Path.Combine(Main, name), PdfDocumentOpenMode.Import).Pages.Cast(Of PdfPage).Select(Function(p) p.MediaBox.Width & If(p.Rotate = 0, "", "@" & p.Rotate)))
+    End Function
+
+    Private Function Files(ByVal folder As String) As String
+        Return String.Join(" ", Directory.GetFiles(Path.Combine(Main, folder)).Select(Function(f) Path.GetFileName(f)).OrderBy(Function(n) n, StringComparer.Ordinal))
+    End Function
+
+    ''' <summary>Starts with the main folder on the command line and clicks the merge button.</summary>
+    Private Function Merge(Optional ByVal allToOne As Boolean = False, Optional ByVal turn As Boolean = False) As Form1
+        Dim f As Form1 = Started(Main & vbTab & "0" & vbTab & Key)
+        f.ChAllToOne.Checked = allToOne
+        f.ChHV.Checked = turn
+        Answer(AddressOf f.BCmdDo.PerformClick)
+        Return f
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(Main, True)
+    End Sub
 
     <Fact>
     Public Sub StartWithCommandLineStoresSpeed()
@@ -81,5 +118,63 @@ Public Class Form1Tests
         Dim f As Form1 = Started("")
         Assert.Equal("消息", Answer(AddressOf f.BCmdAbout.PerformClick))
         f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub MergeJoinsEachSeriesInSerialOrder()
+        ' Rep_10 lists first, so the serial sort must move element 0.
+        Pdf("s/Rep_10.pdf", 110) : Pdf("s/Rep_2.pdf", 102, 103) : Pdf("s/Rep_9.pdf", 109)
+        Pdf("s/Other3.pdf", 300) : Pdf("s/Cover.pdf", 400)
+        Dim f As Form1 = Merge()
+        Assert.Equal("Cover.pdf Other3.pdf Rep.pdf", Files("s"))
+        Assert.Equal("102 103 109 110", Pages("s/Rep.pdf"))
+        Assert.Equal("示例Pdf专用合并器", f.Text)
+        Assert.True(f.BCmdDo.Enabled And f.BCmdIn.Enabled)
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub MergeOfAMissingMainFolderOnlyShowsItsMessage()
+        Dim f As Form1 = Started(Path.Combine(Main, "missing") & vbTab & "0" & vbTab & Key)
+        f.ChAllToOne.Checked = True
+        Assert.Equal("消息", Answer(AddressOf f.BCmdDo.PerformClick))
+        Assert.True(f.ChAllToOne.Checked) ' a run clears it
+        f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub RunsKeepTheirOwnBase()
+        Pdf("a/A1.pdf", 101) : Pdf("a/A2.pdf", 102) : Pdf("a/B1.pdf", 201) : Pdf("a/C1.pdf", 301) : Pdf("a/C2.pdf", 302)
+        Pdf("c/Rep_1.pdf", 101) : Pdf("c/Rep2.pdf", 102) : Pdf("c/Rep3.pdf", 103)
+        Merge().Dispose()
+        Assert.Equal("A.pdf B1.pdf C.pdf", Files("a"))
+        Assert.Equal("301 302", Pages("a/C.pdf"))
+        Assert.Equal("101 102 103", Pages("c/Rep.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub AllToOneMergesEachSubfolderBesideIt()
+        Pdf("Alpha/B.pdf", 202) : Pdf("Alpha/a.pdf", 201) : Pdf("Beta/x.pdf", 301)
+        File.WriteAllText(Path.Combine(Main, "Alpha", "notes.txt"), "")
+        Merge(allToOne:=True).Dispose()
+        Assert.Equal("Alpha.pdf Beta.pdf", Files(""))
+        Assert.Equal("201 202", Pages("Alpha.pdf"))
+        Assert.Equal("notes.txt", Files("Alpha"))
+    End Sub
+
+    <Fact>
+    Public Sub LandscapePagesAreTurned()
+        Pdf("s/P1.pdf", 600, 300) : Pdf("s/P2.pdf", 700)
+        Merge(turn:=True).Dispose()
+        Assert.Equal("600@270 300 700@270", Pages("s/P.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub TrialLeavesTheLaterSeriesUnmerged()
+        For Each c As Char In "ABCDEFGHIJ"
+            Pdf("s/" & c & "1.pdf", 100) : Pdf("s/" & c & "2.pdf", 100)
+        Next
+        Merge().Dispose()
+        Assert.Equal("A.pdf B.pdf C.pdf D.pdf E.pdf F.pdf G.pdf H.pdf I.pdf J1.pdf J2.pdf", Files("s"))
     End Sub
 End Class

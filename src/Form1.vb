@@ -154,13 +154,14 @@ Public Class Form1
                         ' The trailing vbTab makes Fir equal the number of names.
                         MyPdfF = Split(DelFiles, vbTab)
                         Fir = UBound(MyPdfF)
-                        If Fir > 0 Then MyMergPdf(MyPdfF, folder, "", PdfPath)
-
-                        For MFi = 0 To Fir
-                            On Error Resume Next
-                            Kill(str_files(MFi))
-                            Application.DoEvents()
-                        Next
+                        ' Only a complete, saved merge deletes the folder's PDFs.
+                        If Fir > 0 AndAlso MyMergPdf(MyPdfF, folder, "", PdfPath) Then
+                            For MFi = 0 To Fir
+                                On Error Resume Next
+                                Kill(str_files(MFi))
+                                Application.DoEvents()
+                            Next
+                        End If
                         ' Without VLD, the run stops after five folders have been merged.
                         If HasDoneC >= 5L And Not VLD Then
                             Abort = True
@@ -281,13 +282,14 @@ Public Class Form1
                             T4 = Mid(AllF(0), I0 + 1)
                             tmpStr = Strings.Left(T4, Len(T4) - 4)
                         End If
-                        MyMergPdf(PF, Subpath, tmpStr, T2)
-                        ' Stopping at T0 - 1 skips only the empty trailing element, so every name
-                        ' in the run is deleted.
-                        For I0 = 0 To T0 - 1L
-                            On Error Resume Next
-                            Kill(Subpath & "\" & PF(I0))
-                        Next
+                        ' Only a complete, saved merge deletes the run. Stopping at T0 - 1 skips
+                        ' only the empty trailing element, so every name in the run is deleted.
+                        If MyMergPdf(PF, Subpath, tmpStr, T2) Then
+                            For I0 = 0 To T0 - 1L
+                                On Error Resume Next
+                                Kill(Subpath & "\" & PF(I0))
+                            Next
+                        End If
                         FoundFile = False
                     End If
                     SortArr(j, 1) = T3
@@ -308,11 +310,12 @@ Public Class Form1
                         T4 = Mid(AllF(0), I0 + 1)
                         tmpStr = Strings.Left(T4, Len(T4) - 4)
                     End If
-                    MyMergPdf(PF, Subpath, tmpStr, T2)
-                    For I0 = 0 To T0 - 1L
-                        On Error Resume Next
-                        Kill(Subpath & "\" & PF(I0))
-                    Next
+                    If MyMergPdf(PF, Subpath, tmpStr, T2) Then
+                        For I0 = 0 To T0 - 1L
+                            On Error Resume Next
+                            Kill(Subpath & "\" & PF(I0))
+                        Next
+                    End If
                     FoundFile = False
                 End If
             Else
@@ -332,12 +335,13 @@ Public Class Form1
                 T4 = Mid(AllF(0), I0 + 1)
                 tmpStr = Strings.Left(T4, Len(T4) - 4)
             End If
-            MyMergPdf(PF2, Subpath, tmpStr, T2)
-            For I0 = 0 To T0 - 1L
-                On Error Resume Next
-                Kill(Subpath & "\" & PF2(I0))
-                Application.DoEvents()
-            Next
+            If MyMergPdf(PF2, Subpath, tmpStr, T2) Then
+                For I0 = 0 To T0 - 1L
+                    On Error Resume Next
+                    Kill(Subpath & "\" & PF2(I0))
+                    Application.DoEvents()
+                Next
+            End If
             FoundFile = False
         End If
         Return FndPdf
@@ -418,8 +422,8 @@ Public Class Form1
     End Function
 
     ''' <summary>
-    ''' Merges into the first listed document and writes it to PdfName. Each appended source is
-    ''' deleted right after its pages are added, and the first source is deleted after saving.
+    ''' Merges into the first listed document and writes it to PdfName; once that is saved, the
+    ''' merged sources are deleted. Returns True when every listed document was merged and saved.
     ''' </summary>
     Public Function MyMergPdf(ByVal PdfFiles() As String, ByVal Path As String, ByVal BaseName As String, ByVal PdfName As String) As Boolean
         Dim TitLe As String
@@ -449,7 +453,7 @@ Public Class Form1
             RstG = PopoAsc(CInt(UB))
         End If
         ' Once active, On Error Resume Next covers the rest of this method, so a missing old
-        ' output or a failed load or delete does not stop the loop.
+        ' output or a failed delete does not stop it; a source that fails to load ends the loop.
         On Error Resume Next
         Kill(PdfName)
         StrA = ""
@@ -475,8 +479,10 @@ Public Class Form1
         For i = 1 To PdfFiles.GetUpperBound(0)
             If PdfFiles(i) <> "" Then
                 ' In group mode, merging stops at the first name without the prefix.
-                If Not Bobo(i, 0) Like StrA & "*" And BaseName <> "" Then Exit For
+                If Not Bobo(i, 0).StartsWith(StrA, StringComparison.Ordinal) And BaseName <> "" Then Exit For
+                On Error Resume Next
                 PdfF = New Document(Path & "\" & Bobo(i, 0) & ".pdf")
+                If Err.Number <> 0 Then Exit For
                 If ChHV.Checked Then
                     PgC = PdfF.Pages.Count
                     For PosI = 1 To PgC
@@ -490,15 +496,17 @@ Public Class Form1
                 On Error Resume Next
                 PdF.Pages.Add(PdfF.Pages)
                 Me.Text = Me.Tag & "  正在合并Pdf中..." & i + 1L & "/" & UB & "；已合并" & HasDoneC
-                On Error Resume Next
-                Kill(Path & "\" & Bobo(i, 0) & ".pdf")
             End If
             Application.DoEvents()
         Next
         On Error Resume Next
         PdF.Save(PdfName)
-        On Error Resume Next
-        Kill(Path & "\" & Bobo(0, 0) & ".pdf")
+        If Err.Number = 0 Then
+            MyMergPdf = i > UB
+            For PosI2 = 0 To CInt(Math.Min(i, UB)) - 1
+                Kill(Path & "\" & Bobo(PosI2, 0) & ".pdf")
+            Next
+        End If
         If ChAllToOne.Checked Then
             ' In all-to-one mode SearchFile does the counting, so the count is not raised here.
             If HasDoneC > 5L And Not VLD Then

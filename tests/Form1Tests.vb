@@ -146,20 +146,37 @@ Public Class Form1Tests
     Public Sub RunsKeepTheirOwnBase()
         Pdf("a/A1.pdf", 101) : Pdf("a/A2.pdf", 102) : Pdf("a/B1.pdf", 201) : Pdf("a/C1.pdf", 301) : Pdf("a/C2.pdf", 302)
         Pdf("c/Rep_1.pdf", 101) : Pdf("c/Rep2.pdf", 102) : Pdf("c/Rep3.pdf", 103)
+        Pdf("h/No #1.pdf", 101) : Pdf("h/No #2.pdf", 102)
         Merge().Dispose()
         Assert.Equal("A.pdf B1.pdf C.pdf", Files("a"))
         Assert.Equal("301 302", Pages("a/C.pdf"))
         Assert.Equal("101 102 103", Pages("c/Rep.pdf"))
+        Assert.Equal("No #.pdf", Files("h"))
+        Assert.Equal("101 102", Pages("h/No #.pdf"))
+    End Sub
+
+    <Fact>
+    Public Sub ADamagedSourceKeepsTheFilesNotMerged()
+        Pdf("x/X_2.pdf", 102) : Pdf("y/Y_1.pdf", 101) : Pdf("y/Y_3.pdf", 103)
+        File.WriteAllText(Path.Combine(Main, "x", "X_1.pdf"), "")
+        File.WriteAllText(Path.Combine(Main, "y", "Y_2.pdf"), "")
+        Merge().Dispose()
+        Assert.Equal("X_1.pdf X_2.pdf", Files("x"))
+        Assert.Equal("Y.pdf Y_2.pdf Y_3.pdf", Files("y"))
+        Assert.Equal("101", Pages("y/Y.pdf"))
     End Sub
 
     <Fact>
     Public Sub AllToOneMergesEachSubfolderBesideIt()
         Pdf("Alpha/B.pdf", 202) : Pdf("Alpha/a.pdf", 201) : Pdf("Beta/x.pdf", 301)
         File.WriteAllText(Path.Combine(Main, "Alpha", "notes.txt"), "")
+        Pdf("Gamma/b.pdf", 401)
+        File.WriteAllText(Path.Combine(Main, "Gamma", "a.pdf"), "")
         Merge(allToOne:=True).Dispose()
         Assert.Equal("Alpha.pdf Beta.pdf", Files(""))
         Assert.Equal("201 202", Pages("Alpha.pdf"))
         Assert.Equal("notes.txt", Files("Alpha"))
+        Assert.Equal("a.pdf b.pdf", Files("Gamma")) ' a damaged first PDF leaves nothing saved
     End Sub
 
     <Fact>

@@ -11,7 +11,7 @@ Public Class Form1
     Private SortArr(,) As String = New String(0, 0) {}
     Private DelFiles As String
     Private Abort As Boolean
-    Private Bobo(,) As String = New String(0, 0) {}
+    Private MergeList(,) As String = New String(0, 0) {}
     Private AppTitle As String
     Private HasDoneC As Long
     Private Fi As Long, Fir As Long
@@ -138,16 +138,16 @@ Public Class Form1
                         DelFiles = ""
                         SortArr = Nothing
                         ReDim SortArr(CInt(FF), 1)
-                        Bobo = Nothing
-                        ReDim Bobo(CInt(FF), 1)
+                        MergeList = Nothing
+                        ReDim MergeList(CInt(FF), 1)
                         For MFi = 0 To FF
                             Fi = InStrRev(str_files(MFi), Path.DirectorySeparatorChar)
                             dTmp = Mid(str_files(MFi), Fi + 1)
                             Fi = InStrRev(dTmp, ".")
                             dTmp = Strings.Left(dTmp, Fi - 1)
                             DelFiles = DelFiles & dTmp & vbTab
-                            Bobo(MFi, 0) = dTmp
-                            Bobo(MFi, 1) = CStr(0)
+                            MergeList(MFi, 0) = dTmp
+                            MergeList(MFi, 1) = CStr(0)
                             Me.Text = Tag & "  Pdf文件名再次提取中..." & MFi + 1 & "/" & FF & "，已合并" & HasDoneC
                             Application.DoEvents()
                         Next
@@ -168,7 +168,7 @@ Public Class Form1
                         End If
                     End If
                     SortArr = Nothing
-                    Bobo = Nothing
+                    MergeList = Nothing
                 End If
                 Exit For
             End If
@@ -349,39 +349,40 @@ Public Class Form1
 
 
     ''' <summary>
-    ''' Bubble-sorts Bobo by Val of column 1, then copies the names in column 0 back into SortArr.
+    ''' Bubble-sorts MergeList by Val of column 1, then copies the names in column 0 back into
+    ''' SortArr.
     ''' Returns True if any pair was swapped.
     ''' </summary>
-    Private Function PopoAsc(ByVal m As Integer) As Boolean
+    Private Function BubbleSortAsc(ByVal m As Integer) As Boolean
         Dim i1 As Integer
         Dim j1 As Integer
-        Dim Dsa As Boolean
-        Dim I5 As String
+        Dim Swapped As Boolean
+        Dim SwapTmp As String
         Dim i2 As Integer
         For i1 = 1 To m - 1
             For j1 = 0 To m - i1 - 1
                 On Error Resume Next
                 ' Val makes the order numeric, not textual, so "2" comes before "10" and "007"
                 ' counts as 7.
-                If Val(Bobo(j1, 1)) > Val(Bobo(j1 + 1, 1)) Then
+                If Val(MergeList(j1, 1)) > Val(MergeList(j1 + 1, 1)) Then
                     For i2 = 0 To 1
                         On Error Resume Next
-                        I5 = Bobo(j1, i2)
-                        Dsa = True
+                        SwapTmp = MergeList(j1, i2)
+                        Swapped = True
                         On Error Resume Next
-                        Bobo(j1, i2) = Bobo(j1 + 1, i2)
+                        MergeList(j1, i2) = MergeList(j1 + 1, i2)
                         On Error Resume Next
-                        Bobo(j1 + 1, i2) = I5
+                        MergeList(j1 + 1, i2) = SwapTmp
                     Next
                 End If
                 Application.DoEvents()
             Next
         Next
         For i1 = 0 To m - 1
-            SortArr(i1, 0) = Bobo(i1, 0)
+            SortArr(i1, 0) = MergeList(i1, 0)
             Application.DoEvents()
         Next
-        Return Dsa
+        Return Swapped
     End Function
     ''' <summary>
     ''' Splits a name into a base and trailing digits, e.g. "Rep_12" gives base "Rep_" and number
@@ -441,16 +442,16 @@ Public Class Form1
         Dim PgC As Integer, PgC2 As Integer
         Dim RstG As Boolean
         Me.Text = Tag & "  Pdf文件名排序中，请稍候..." & "，已合并" & HasDoneC
-        ' A non-empty BaseName means a serial-number group, so Bobo is refilled from SortArr and
-        ' sorted by serial. With an empty BaseName, Bobo keeps the order SearchFile gave it.
+        ' A non-empty BaseName means a serial-number group, so MergeList is refilled from SortArr
+        ' and sorted by serial. With an empty BaseName, MergeList keeps the order SearchFile gave it.
         If BaseName <> "" Then
-            ReDim Bobo(UB - 1L, 1)
+            ReDim MergeList(UB - 1L, 1)
             For i = 0 To UB - 1L
-                Bobo(i, 0) = SortArr(i, 0)
-                Bobo(i, 1) = SortArr(i, 1)
+                MergeList(i, 0) = SortArr(i, 0)
+                MergeList(i, 1) = SortArr(i, 1)
                 Application.DoEvents()
             Next
-            RstG = PopoAsc(CInt(UB))
+            RstG = BubbleSortAsc(CInt(UB))
         End If
         ' Once active, On Error Resume Next covers the rest of this method, so a missing old
         ' output or a failed delete does not stop it; a source that fails to load ends the loop.
@@ -459,11 +460,11 @@ Public Class Form1
         StrA = ""
         ' StrA is the base of the first file, trimmed as GetFiles trims it, and is the prefix every
         ' later file must share.
-        Res = GetBaseNum(Bobo(0, 0), StrA, TmPr)
+        Res = GetBaseNum(MergeList(0, 0), StrA, TmPr)
         StrA = Trim(StrA)
         If Strings.Right(StrA, 1) = "_" Then StrA = Strings.Left(StrA, Len(StrA) - 1)
         Me.Text = Tag & "  正在合并Pdf中..." & "，已合并" & HasDoneC
-        PdF = New Document(Path & "\" & Bobo(0, 0) & ".pdf")
+        PdF = New Document(Path & "\" & MergeList(0, 0) & ".pdf")
         PgC = PdF.Pages.Count
         ' Landscape means width greater than height. Such pages get a 270 degree rotation so they
         ' read upright.
@@ -479,9 +480,9 @@ Public Class Form1
         For i = 1 To PdfFiles.GetUpperBound(0)
             If PdfFiles(i) <> "" Then
                 ' In group mode, merging stops at the first name without the prefix.
-                If Not Bobo(i, 0).StartsWith(StrA, StringComparison.Ordinal) And BaseName <> "" Then Exit For
+                If Not MergeList(i, 0).StartsWith(StrA, StringComparison.Ordinal) And BaseName <> "" Then Exit For
                 On Error Resume Next
-                PdfF = New Document(Path & "\" & Bobo(i, 0) & ".pdf")
+                PdfF = New Document(Path & "\" & MergeList(i, 0) & ".pdf")
                 If Err.Number <> 0 Then Exit For
                 If ChHV.Checked Then
                     PgC = PdfF.Pages.Count
@@ -504,7 +505,7 @@ Public Class Form1
         If Err.Number = 0 Then
             MyMergPdf = i > UB
             For PosI2 = 0 To CInt(Math.Min(i, UB)) - 1
-                Kill(Path & "\" & Bobo(PosI2, 0) & ".pdf")
+                Kill(Path & "\" & MergeList(PosI2, 0) & ".pdf")
             Next
         End If
         If ChAllToOne.Checked Then

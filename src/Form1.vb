@@ -188,17 +188,17 @@ Public Class Form1
     ''' 提取某一子文件夹中的Pdf文档
     ''' </summary>
     Private Function GetFiles(ByVal Subpath As String) As Boolean
-        Dim PName As String
+        Dim BaseName As String
         Dim dTmp As String = ""
-        Dim Rst As Boolean
-        Dim tmpStr As String
+        Dim HasSerial As Boolean
+        Dim MergeBase As String
         Dim AllF() As String
-        Dim T1 As String
+        Dim BareName As String
         Dim FndPdf As Boolean
         Dim AllFn As Long
         Dim FoundFile As Boolean
-        Dim T0 As Long
-        Dim T3 As String = "999999999"
+        Dim RunCount As Long
+        Dim Serial As String = "999999999"
         Dim strFile As String
         Dim AllFs As String = ""
         ' Dir returns bare file names, in the order the file system lists them.
@@ -218,11 +218,11 @@ Public Class Form1
         ' example, three files split into four elements, giving AllFn = 3.
         AllF = Split(AllFs, vbCrLf)
         Dim I0 As Integer
-        Dim PDFStr As String = ""
-        Dim T2 As String
-        Dim T4 As String
+        Dim RunBase As String = ""
+        Dim RunPdf As String
+        Dim FirstName As String
         Dim j As Long
-        Dim tmps As String = ""
+        Dim RunFiles As String = ""
         AllFn = AllF.GetUpperBound(0)
         Array.Sort(AllF, 0, CInt(AllFn), StringComparer.OrdinalIgnoreCase)
         SortArr = Nothing
@@ -233,85 +233,85 @@ Public Class Form1
         For I = 0 To AllFn - 1
             Me.Text = Tag & "   文件名提取中..." & I + 1 & "/" & AllFn
             I0 = InStrRev(AllF(I), ".")
-            T1 = Strings.Left(AllF(I), I0 - 1)
-            Rst = GetBaseNum(T1, PName, T3)
-            If Rst Then
+            BareName = Strings.Left(AllF(I), I0 - 1)
+            HasSerial = GetBaseNum(BareName, BaseName, Serial)
+            If HasSerial Then
                 DelFiles = DelFiles & AllF(I) & vbCrLf
             End If
             Application.DoEvents()
         Next
-        ' Builds runs of consecutive files sharing one base. tmps holds the run's names separated
-        ' by Chr(0).
+        ' Builds runs of consecutive files sharing one base. RunFiles holds the run's names
+        ' separated by Chr(0).
         For I = 0 To AllFn - 1
             If Not FoundFile Then FoundFile = False
             I0 = InStrRev(AllF(I), ".")
-            T1 = Strings.Left(AllF(I), I0 - 1)
-            Rst = GetBaseNum(T1, PName, T3)
-            If Rst Then
-                SortArr(j, 1) = T3
-                SortArr(j, 0) = T1
+            BareName = Strings.Left(AllF(I), I0 - 1)
+            HasSerial = GetBaseNum(BareName, BaseName, Serial)
+            If HasSerial Then
+                SortArr(j, 1) = Serial
+                SortArr(j, 0) = BareName
                 j = j + 1L
                 ' A base ending in "_" has it trimmed, so "Rep_1" and "Rep1" join the same run and
                 ' the output is named Rep.pdf.
-                PName = Trim(PName)
-                If Strings.Right(PName, 1) = "_" Then
-                    PName = Strings.Left(PName, Len(PName) - 1)
+                BaseName = Trim(BaseName)
+                If Strings.Right(BaseName, 1) = "_" Then
+                    BaseName = Strings.Left(BaseName, Len(BaseName) - 1)
                 End If
-                ' An empty PDFStr means a new run starts here.
-                If PDFStr = PName Or PDFStr = "" Then
-                    PDFStr = PName
-                    tmpStr = PName
-                    If j = 1 Then tmps = ""
-                    tmps = tmps & AllF(I) & Chr(0)
-                    T2 = Subpath & "\" & PName & ".pdf"
+                ' An empty RunBase means a new run starts here.
+                If RunBase = BaseName Or RunBase = "" Then
+                    RunBase = BaseName
+                    MergeBase = BaseName
+                    If j = 1 Then RunFiles = ""
+                    RunFiles = RunFiles & AllF(I) & Chr(0)
+                    RunPdf = Subpath & "\" & BaseName & ".pdf"
                 Else
                     ' The base changed, so the finished run is flushed and the current file starts
                     ' the next run.
-                    PDFStr = PName
-                    Dim PF() As String = Split(tmps, Chr(0))
-                    tmps = AllF(I) & Chr(0)
-                    T0 = UBound(PF)
+                    RunBase = BaseName
+                    Dim PF() As String = Split(RunFiles, Chr(0))
+                    RunFiles = AllF(I) & Chr(0)
+                    RunCount = UBound(PF)
                     j = 0L
-                    ' Split leaves a trailing empty element, so T0 > 1 means at least two names. A
-                    ' single file is never merged or deleted.
-                    If T0 > 1L Then
+                    ' Split leaves a trailing empty element, so RunCount > 1 means at least two
+                    ' names. A single file is never merged or deleted.
+                    If RunCount > 1L Then
                         ' Strips the 4-character ".pdf" from the first bare name, e.g. "Scan3.pdf"
                         ' gives "Scan3".
-                        If tmpStr = "" Then
+                        If MergeBase = "" Then
                             I0 = InStrRev(AllF(0), "\")
-                            T4 = Mid(AllF(0), I0 + 1)
-                            tmpStr = Strings.Left(T4, Len(T4) - 4)
+                            FirstName = Mid(AllF(0), I0 + 1)
+                            MergeBase = Strings.Left(FirstName, Len(FirstName) - 4)
                         End If
-                        ' Only a complete, saved merge deletes the run. Stopping at T0 - 1 skips
-                        ' only the empty trailing element, so every name in the run is deleted.
-                        If MyMergPdf(PF, Subpath, tmpStr, T2) Then
-                            For I0 = 0 To T0 - 1L
+                        ' Only a complete, saved merge deletes the run. Stopping at RunCount - 1
+                        ' skips only the empty trailing element, so every name in the run is deleted.
+                        If MyMergPdf(PF, Subpath, MergeBase, RunPdf) Then
+                            For I0 = 0 To RunCount - 1L
                                 On Error Resume Next
                                 Kill(Subpath & "\" & PF(I0))
                             Next
                         End If
                         FoundFile = False
                     End If
-                    SortArr(j, 1) = T3
-                    SortArr(j, 0) = T1
+                    SortArr(j, 1) = Serial
+                    SortArr(j, 0) = BareName
                     j = j + 1L
                 End If
-            ElseIf Not Rst And tmps <> "" Then
+            ElseIf Not HasSerial And RunFiles <> "" Then
                 FoundFile = True
-                tmpStr = PDFStr
-                PDFStr = ""
-                Dim PF() As String = Split(tmps, Chr(0))
-                tmps = AllF(I) & Chr(0)
-                T0 = UBound(PF)
+                MergeBase = RunBase
+                RunBase = ""
+                Dim PF() As String = Split(RunFiles, Chr(0))
+                RunFiles = AllF(I) & Chr(0)
+                RunCount = UBound(PF)
                 j = 0L
-                If T0 > 1L Then
-                    If tmpStr = "" Then
+                If RunCount > 1L Then
+                    If MergeBase = "" Then
                         I0 = InStrRev(AllF(0), "\")
-                        T4 = Mid(AllF(0), I0 + 1)
-                        tmpStr = Strings.Left(T4, Len(T4) - 4)
+                        FirstName = Mid(AllF(0), I0 + 1)
+                        MergeBase = Strings.Left(FirstName, Len(FirstName) - 4)
                     End If
-                    If MyMergPdf(PF, Subpath, tmpStr, T2) Then
-                        For I0 = 0 To T0 - 1L
+                    If MyMergPdf(PF, Subpath, MergeBase, RunPdf) Then
+                        For I0 = 0 To RunCount - 1L
                             On Error Resume Next
                             Kill(Subpath & "\" & PF(I0))
                         Next
@@ -320,23 +320,23 @@ Public Class Form1
                 End If
             Else
                 FoundFile = False
-                PDFStr = ""
-                tmps = ""
+                RunBase = ""
+                RunFiles = ""
             End If
             If Abort Then Exit For
             Application.DoEvents()
         Next
         ' Flushes the last run, which no base change has closed.
-        Dim PF2() As String = Split(tmps, Chr(0))
-        T0 = UBound(PF2)
-        If T0 > 1L Then
-            If tmpStr = "" Then
+        Dim PF2() As String = Split(RunFiles, Chr(0))
+        RunCount = UBound(PF2)
+        If RunCount > 1L Then
+            If MergeBase = "" Then
                 I0 = InStrRev(AllF(0), "\")
-                T4 = Mid(AllF(0), I0 + 1)
-                tmpStr = Strings.Left(T4, Len(T4) - 4)
+                FirstName = Mid(AllF(0), I0 + 1)
+                MergeBase = Strings.Left(FirstName, Len(FirstName) - 4)
             End If
-            If MyMergPdf(PF2, Subpath, tmpStr, T2) Then
-                For I0 = 0 To T0 - 1L
+            If MyMergPdf(PF2, Subpath, MergeBase, RunPdf) Then
+                For I0 = 0 To RunCount - 1L
                     On Error Resume Next
                     Kill(Subpath & "\" & PF2(I0))
                     Application.DoEvents()

@@ -426,18 +426,18 @@ Public Class Form1
     ''' Merges into the first listed document and writes it to PdfName; once that is saved, the
     ''' merged sources are deleted. Returns True when every listed document was merged and saved.
     ''' </summary>
-    Public Function MyMergPdf(ByVal PdfFiles() As String, ByVal Path As String, ByVal BaseName As String, ByVal PdfName As String) As Boolean
+    Public Function MyMergPdf(ByVal PdfFiles() As String, ByVal Folder As String, ByVal BaseName As String, ByVal PdfName As String) As Boolean
         Dim TitLe As String
         Dim i As Long
         Dim PosI As Integer, PosI2 As Integer
         Dim RotAngle As Double, RotAngle2 As Double
-        Dim HeiG As Double, WidtH As Double, HeiG2 As Double, WidtH2 As Double
+        Dim PageHeight As Double, PageWidth As Double, PageHeight2 As Double, PageWidth2 As Double
         Dim StrA As String
         Dim Res As Boolean
-        Dim PdF As Document
+        Dim MergedPdf As Document
         Dim UB As Long = UBound(PdfFiles)
-        Dim TmPr As String
-        Dim PdfF As Document
+        Dim Serial As String
+        Dim SourcePdf As Document
         Dim MyFN As String
         Dim PgC As Integer, PgC2 As Integer
         Dim RstG As Boolean
@@ -460,20 +460,20 @@ Public Class Form1
         StrA = ""
         ' StrA is the base of the first file, trimmed as GetFiles trims it, and is the prefix every
         ' later file must share.
-        Res = GetBaseNum(MergeList(0, 0), StrA, TmPr)
+        Res = GetBaseNum(MergeList(0, 0), StrA, Serial)
         StrA = Trim(StrA)
         If Strings.Right(StrA, 1) = "_" Then StrA = Strings.Left(StrA, Len(StrA) - 1)
         Me.Text = Tag & "  正在合并Pdf中..." & "，已合并" & HasDoneC
-        PdF = New Document(Path & "\" & MergeList(0, 0) & ".pdf")
-        PgC = PdF.Pages.Count
+        MergedPdf = New Document(Folder & "\" & MergeList(0, 0) & ".pdf")
+        PgC = MergedPdf.Pages.Count
         ' Landscape means width greater than height. Such pages get a 270 degree rotation so they
         ' read upright.
         If ChHV.Checked Then
             For j = 1 To PgC
-                WidtH = PdF.Pages(j).PageInfo.Width
-                HeiG = PdF.Pages(j).PageInfo.Height
-                If WidtH > HeiG Then
-                    PdF.Pages(j).Rotate = Aspose.Pdf.Rotation.on270
+                PageWidth = MergedPdf.Pages(j).PageInfo.Width
+                PageHeight = MergedPdf.Pages(j).PageInfo.Height
+                If PageWidth > PageHeight Then
+                    MergedPdf.Pages(j).Rotate = Aspose.Pdf.Rotation.on270
                 End If
             Next
         End If
@@ -482,30 +482,30 @@ Public Class Form1
                 ' In group mode, merging stops at the first name without the prefix.
                 If Not MergeList(i, 0).StartsWith(StrA, StringComparison.Ordinal) And BaseName <> "" Then Exit For
                 On Error Resume Next
-                PdfF = New Document(Path & "\" & MergeList(i, 0) & ".pdf")
+                SourcePdf = New Document(Folder & "\" & MergeList(i, 0) & ".pdf")
                 If Err.Number <> 0 Then Exit For
                 If ChHV.Checked Then
-                    PgC = PdfF.Pages.Count
+                    PgC = SourcePdf.Pages.Count
                     For PosI = 1 To PgC
-                        WidtH2 = PdfF.Pages(PosI).PageInfo.Width
-                        HeiG2 = PdfF.Pages(PosI).PageInfo.Height
-                        If WidtH2 > HeiG2 Then
-                            PdfF.Pages(PosI).Rotate = Aspose.Pdf.Rotation.on270
+                        PageWidth2 = SourcePdf.Pages(PosI).PageInfo.Width
+                        PageHeight2 = SourcePdf.Pages(PosI).PageInfo.Height
+                        If PageWidth2 > PageHeight2 Then
+                            SourcePdf.Pages(PosI).Rotate = Aspose.Pdf.Rotation.on270
                         End If
                     Next
                 End If
                 On Error Resume Next
-                PdF.Pages.Add(PdfF.Pages)
+                MergedPdf.Pages.Add(SourcePdf.Pages)
                 Me.Text = Me.Tag & "  正在合并Pdf中..." & i + 1L & "/" & UB & "；已合并" & HasDoneC
             End If
             Application.DoEvents()
         Next
         On Error Resume Next
-        PdF.Save(PdfName)
+        MergedPdf.Save(PdfName)
         If Err.Number = 0 Then
             MyMergPdf = i > UB
             For PosI2 = 0 To CInt(Math.Min(i, UB)) - 1
-                Kill(Path & "\" & MergeList(PosI2, 0) & ".pdf")
+                Kill(Folder & "\" & MergeList(PosI2, 0) & ".pdf")
             Next
         End If
         If ChAllToOne.Checked Then

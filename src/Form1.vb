@@ -97,29 +97,29 @@ Public Class Form1
     Function SearchFile(ByVal folder As String, Optional ByVal PdfMerge As Boolean = False)
         Dim str_files() As String
         Dim strFile As String
-        Dim dTmp As String = ""
+        Dim BareName As String = ""
         Dim sPath As String
         Dim PdfPath As String = ""
         Dim PdfName As String = ""
-        Dim PdfI() As String
+        Dim AllFiles() As String
         Dim StrA As String = ""
         If Not Directory.Exists(folder) Then Return String.Empty
-        PdfI = Directory.GetFiles(folder)
+        AllFiles = Directory.GetFiles(folder)
         Dim MStr As String = ""
         Dim I As Integer
         Dim SubStr As String
-        Dim MyPdfF() As String
-        Dim FF As Long, Fi As Long, Fir As Long
+        Dim PdfNames() As String
+        Dim LastPdf As Long, Fi As Long, Fir As Long
         Dim tmp As String = ""
         ' When merging, the loop exits after its first file, so a folder is handled once if it
         ' holds at least one PDF.
-        For I = 0 To PdfI.GetUpperBound(0)
+        For I = 0 To AllFiles.GetUpperBound(0)
             SubStr = ""
-            Fi = InStrRev(PdfI(I), ".")
+            Fi = InStrRev(AllFiles(I), ".")
             On Error Resume Next
-            SubStr = "*" & Mid(PdfI(I), CInt(Fi)).ToLower
-            Fi = InStrRev(PdfI(I), Path.DirectorySeparatorChar)
-            sPath = Strings.Left(PdfI(I), CInt(Fi))
+            SubStr = "*" & Mid(AllFiles(I), CInt(Fi)).ToLower
+            Fi = InStrRev(AllFiles(I), Path.DirectorySeparatorChar)
+            sPath = Strings.Left(AllFiles(I), CInt(Fi))
             If PdfMerge Then
                 strFile = Dir(sPath & "\*.pdf")
                 If strFile <> "" Then
@@ -134,28 +134,28 @@ Public Class Form1
                         PdfPath = Strings.Left(folder, Fi - 1)
                         PdfName = Mid(folder, Fi + 1)
                         PdfPath = PdfPath & "\" & PdfName & ".pdf"
-                        FF = str_files.GetUpperBound(0)
+                        LastPdf = str_files.GetUpperBound(0)
                         DelFiles = ""
                         SortArr = Nothing
-                        ReDim SortArr(CInt(FF), 1)
+                        ReDim SortArr(CInt(LastPdf), 1)
                         MergeList = Nothing
-                        ReDim MergeList(CInt(FF), 1)
-                        For MFi = 0 To FF
+                        ReDim MergeList(CInt(LastPdf), 1)
+                        For MFi = 0 To LastPdf
                             Fi = InStrRev(str_files(MFi), Path.DirectorySeparatorChar)
-                            dTmp = Mid(str_files(MFi), Fi + 1)
-                            Fi = InStrRev(dTmp, ".")
-                            dTmp = Strings.Left(dTmp, Fi - 1)
-                            DelFiles = DelFiles & dTmp & vbTab
-                            MergeList(MFi, 0) = dTmp
+                            BareName = Mid(str_files(MFi), Fi + 1)
+                            Fi = InStrRev(BareName, ".")
+                            BareName = Strings.Left(BareName, Fi - 1)
+                            DelFiles = DelFiles & BareName & vbTab
+                            MergeList(MFi, 0) = BareName
                             MergeList(MFi, 1) = CStr(0)
-                            Me.Text = Tag & "  Pdf文件名再次提取中..." & MFi + 1 & "/" & FF & "，已合并" & HasDoneC
+                            Me.Text = Tag & "  Pdf文件名再次提取中..." & MFi + 1 & "/" & LastPdf & "，已合并" & HasDoneC
                             Application.DoEvents()
                         Next
                         ' The trailing vbTab makes Fir equal the number of names.
-                        MyPdfF = Split(DelFiles, vbTab)
-                        Fir = UBound(MyPdfF)
+                        PdfNames = Split(DelFiles, vbTab)
+                        Fir = UBound(PdfNames)
                         ' Only a complete, saved merge deletes the folder's PDFs.
-                        If Fir > 0 AndAlso MyMergPdf(MyPdfF, folder, "", PdfPath) Then
+                        If Fir > 0 AndAlso MyMergPdf(PdfNames, folder, "", PdfPath) Then
                             For MFi = 0 To Fir
                                 On Error Resume Next
                                 Kill(str_files(MFi))
@@ -391,13 +391,13 @@ Public Class Form1
     ''' </summary>
     Private Function GetBaseNum(ByVal FileName As String, ByRef BaseName As String, ByRef Number As String) As Boolean
         Dim T1 As String = ""
-        Dim FF As Boolean
-        FF = False
-        Dim TT As String
-        TT = Strings.Right(FileName, 1)
+        Dim FoundBase As Boolean
+        FoundBase = False
+        Dim Ch As String
+        Ch = Strings.Right(FileName, 1)
         ' The checks compare single characters as strings, so only the ASCII digits 0 to 9 count
         ' as digits.
-        If TT < "0" Or TT > "9" Then
+        If Ch < "0" Or Ch > "9" Then
             GetBaseNum = False
             BaseName = FileName
             Number = "9999999999"
@@ -406,15 +406,15 @@ Public Class Form1
         ' Scans from the end, so only the last run of digits is the serial: "A1_07" gives base
         ' "A1_" and number "07".
         For i = Len(FileName) To 1 Step -1
-            TT = Mid(FileName, i, 1)
-            If TT < "0" Or TT > "9" Then
+            Ch = Mid(FileName, i, 1)
+            If Ch < "0" Or Ch > "9" Then
                 BaseName = Strings.Left(FileName, i)
                 Number = Mid(FileName, i + 1)
-                FF = True
+                FoundBase = True
                 Exit For
             End If
         Next
-        If Not FF Then
+        If Not FoundBase Then
             BaseName = ""
             Number = FileName
         End If

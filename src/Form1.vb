@@ -102,22 +102,15 @@ Public Class Form1
         Dim PdfPath As String = ""
         Dim PdfName As String = ""
         Dim AllFiles() As String
-        Dim StrA As String = ""
         If Not Directory.Exists(folder) Then Return String.Empty
         AllFiles = Directory.GetFiles(folder)
-        Dim MStr As String = ""
         Dim I As Integer
-        Dim SubStr As String
         Dim PdfNames() As String
         Dim LastPdf As Long, Fi As Long, Fir As Long
-        Dim tmp As String = ""
         ' When merging, the loop exits after its first file, so a folder is handled once if it
         ' holds at least one PDF.
         For I = 0 To AllFiles.GetUpperBound(0)
-            SubStr = ""
-            Fi = InStrRev(AllFiles(I), ".")
             On Error Resume Next
-            SubStr = "*" & Mid(AllFiles(I), CInt(Fi)).ToLower
             Fi = InStrRev(AllFiles(I), Path.DirectorySeparatorChar)
             sPath = Strings.Left(AllFiles(I), CInt(Fi))
             If PdfMerge Then
@@ -189,14 +182,12 @@ Public Class Form1
     ''' </summary>
     Private Function GetFiles(ByVal Subpath As String) As Boolean
         Dim BaseName As String
-        Dim dTmp As String = ""
         Dim HasSerial As Boolean
         Dim MergeBase As String
         Dim AllF() As String
         Dim BareName As String
         Dim FndPdf As Boolean
         Dim AllFn As Long
-        Dim FoundFile As Boolean
         Dim RunCount As Long
         Dim Serial As String = "999999999"
         Dim strFile As String
@@ -243,7 +234,6 @@ Public Class Form1
         ' Builds runs of consecutive files sharing one base. RunFiles holds the run's names
         ' separated by Chr(0).
         For I = 0 To AllFn - 1
-            If Not FoundFile Then FoundFile = False
             I0 = InStrRev(AllF(I), ".")
             BareName = Strings.Left(AllF(I), I0 - 1)
             HasSerial = GetBaseNum(BareName, BaseName, Serial)
@@ -290,14 +280,12 @@ Public Class Form1
                                 Kill(Subpath & "\" & PF(I0))
                             Next
                         End If
-                        FoundFile = False
                     End If
                     SortArr(j, 1) = Serial
                     SortArr(j, 0) = BareName
                     j = j + 1L
                 End If
             ElseIf Not HasSerial And RunFiles <> "" Then
-                FoundFile = True
                 MergeBase = RunBase
                 RunBase = ""
                 Dim PF() As String = Split(RunFiles, Chr(0))
@@ -316,10 +304,8 @@ Public Class Form1
                             Kill(Subpath & "\" & PF(I0))
                         Next
                     End If
-                    FoundFile = False
                 End If
             Else
-                FoundFile = False
                 RunBase = ""
                 RunFiles = ""
             End If
@@ -342,7 +328,6 @@ Public Class Form1
                     Application.DoEvents()
                 Next
             End If
-            FoundFile = False
         End If
         Return FndPdf
     End Function
@@ -366,12 +351,9 @@ Public Class Form1
                 ' counts as 7.
                 If Val(MergeList(j1, 1)) > Val(MergeList(j1 + 1, 1)) Then
                     For i2 = 0 To 1
-                        On Error Resume Next
                         SwapTmp = MergeList(j1, i2)
                         Swapped = True
-                        On Error Resume Next
                         MergeList(j1, i2) = MergeList(j1 + 1, i2)
-                        On Error Resume Next
                         MergeList(j1 + 1, i2) = SwapTmp
                     Next
                 End If
@@ -390,7 +372,6 @@ Public Class Form1
     ''' and number "9999999999". An all-digit name gives an empty base.
     ''' </summary>
     Private Function GetBaseNum(ByVal FileName As String, ByRef BaseName As String, ByRef Number As String) As Boolean
-        Dim T1 As String = ""
         Dim FoundBase As Boolean
         FoundBase = False
         Dim Ch As String
@@ -419,7 +400,6 @@ Public Class Form1
             Number = FileName
         End If
         GetBaseNum = True
-        Exit Function
     End Function
 
     ''' <summary>
@@ -427,20 +407,15 @@ Public Class Form1
     ''' merged sources are deleted. Returns True when every listed document was merged and saved.
     ''' </summary>
     Public Function MyMergPdf(ByVal PdfFiles() As String, ByVal Folder As String, ByVal BaseName As String, ByVal PdfName As String) As Boolean
-        Dim TitLe As String
         Dim i As Long
         Dim PosI As Integer, PosI2 As Integer
-        Dim RotAngle As Double, RotAngle2 As Double
         Dim PageHeight As Double, PageWidth As Double, PageHeight2 As Double, PageWidth2 As Double
         Dim StrA As String
-        Dim Res As Boolean
         Dim MergedPdf As Document
         Dim UB As Long = UBound(PdfFiles)
         Dim Serial As String
         Dim SourcePdf As Document
-        Dim MyFN As String
-        Dim PgC As Integer, PgC2 As Integer
-        Dim RstG As Boolean
+        Dim PgC As Integer
         Me.Text = Tag & "  Pdf文件名排序中，请稍候..." & "，已合并" & HasDoneC
         ' A non-empty BaseName means a serial-number group, so MergeList is refilled from SortArr
         ' and sorted by serial. With an empty BaseName, MergeList keeps the order SearchFile gave it.
@@ -451,7 +426,7 @@ Public Class Form1
                 MergeList(i, 1) = SortArr(i, 1)
                 Application.DoEvents()
             Next
-            RstG = BubbleSortAsc(CInt(UB))
+            BubbleSortAsc(CInt(UB))
         End If
         ' Once active, On Error Resume Next covers the rest of this method, so a missing old
         ' output or a failed delete does not stop it; a source that fails to load ends the loop.
@@ -460,7 +435,7 @@ Public Class Form1
         StrA = ""
         ' StrA is the base of the first file, trimmed as GetFiles trims it, and is the prefix every
         ' later file must share.
-        Res = GetBaseNum(MergeList(0, 0), StrA, Serial)
+        GetBaseNum(MergeList(0, 0), StrA, Serial)
         StrA = Trim(StrA)
         If Strings.Right(StrA, 1) = "_" Then StrA = Strings.Left(StrA, Len(StrA) - 1)
         Me.Text = Tag & "  正在合并Pdf中..." & "，已合并" & HasDoneC

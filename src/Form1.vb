@@ -37,7 +37,7 @@ Public Class Form1
     End Sub
 
     Private Sub Form1_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        If AppTitle <> "" Then SaveSetting(AppTitle, "Default", "Speed", CStr(1))
+        If AppTitle <> "" Then SaveSetting(AppTitle, "Default", "Speed", "1")
     End Sub
 
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -58,7 +58,7 @@ Public Class Form1
             LIn.Text = MyParas(0)
             BCmdDo.Enabled = True
             VLD = MyParas(1) = "1"
-            SaveSetting(MyParas(2), "Default", "Speed", CStr(0))
+            SaveSetting(MyParas(2), "Default", "Speed", "0")
             AppTitle = MyParas(2)
         Else
             BCmdDo.Enabled = False
@@ -85,7 +85,7 @@ Public Class Form1
         ChAllToOne.Enabled = True
         Shell("explorer.exe """ & LIn.Text & """", AppWinStyle.NormalFocus)
         ' Restores the title, which the progress text overwrote.
-        text = Tag
+        Text = Tag
         BCmdDo.Enabled = True
         BCmdIn.Enabled = True
 
@@ -140,7 +140,7 @@ Public Class Form1
                             BareName = Strings.Left(BareName, Fi - 1)
                             DelFiles = DelFiles & BareName & vbTab
                             MergeList(MFi, 0) = BareName
-                            MergeList(MFi, 1) = CStr(0)
+                            MergeList(MFi, 1) = "0"
                             Me.Text = Tag & "  Pdf文件名再次提取中..." & MFi + 1 & "/" & LastPdf & "，已合并" & HasDoneC
                             Application.DoEvents()
                         Next
